@@ -31,7 +31,7 @@ Public Class Form1
                                 curProcess.Kill()
                                 Try
                                     Using client As New WebClient
-                                        versionsite = client.DownloadString("https://downloads.example/api/version.ini")
+                                        versionsite = client.DownloadString(My.Settings.UpdateServer & "version.ini")
                                     End Using
 
                                     Dim Sitever = versionsite
@@ -49,7 +49,7 @@ Public Class Form1
                                             Dim client1 As New System.Net.WebClient()
                                             AddHandler client1.DownloadProgressChanged, AddressOf client_ProgressChanged
                                             AddHandler client1.DownloadFileCompleted, AddressOf client_DownloadCompleted
-                                            client1.DownloadFileAsync(New Uri("https://downloads.example/api/SellerStatement.exe"), My.Application.Info.DirectoryPath & "\SellerStatement.exe")
+                                            client1.DownloadFileAsync(New Uri(My.Settings.UpdateServer & "SellerStatement.exe"), My.Application.Info.DirectoryPath & "\SellerStatement.exe")
                                             FlatLabel1.Text = "ดาวน์โหลดเวอร์ชั่นใหม่.."
 
                                         Else
@@ -85,7 +85,7 @@ Public Class Form1
                     Try
 
                         Using client As New WebClient
-                            versionsite = client.DownloadString("https://downloads.example/api/version.ini")
+                            versionsite = client.DownloadString(My.Settings.UpdateServer & "version.ini")
                         End Using
 
                         Dim Sitever = versionsite
@@ -103,7 +103,7 @@ Public Class Form1
                                 Dim client1 As New System.Net.WebClient()
                                 AddHandler client1.DownloadProgressChanged, AddressOf client_ProgressChanged
                                 AddHandler client1.DownloadFileCompleted, AddressOf client_DownloadCompleted
-                                client1.DownloadFileAsync(New Uri("https://downloads.example/api/SellerStatement.exe"), My.Application.Info.DirectoryPath & "\SellerStatement.exe")
+                                client1.DownloadFileAsync(New Uri(My.Settings.UpdateServer & "SellerStatement.exe"), My.Application.Info.DirectoryPath & "\SellerStatement.exe")
                                 FlatLabel1.Text = "ดาวน์โหลดเวอร์ชั่นใหม่.."
 
                             Else
@@ -181,7 +181,7 @@ Public Class Form1
 
 
                 Using client As New WebClient
-                    versionsite = client.DownloadString("https://downloads.example/api/version.ini")
+                    versionsite = client.DownloadString(My.Settings.UpdateServer & "version.ini")
                 End Using
 
                 Using sr As New IO.StreamReader(My.Application.Info.DirectoryPath & "\version.ini")
@@ -205,7 +205,7 @@ Public Class Form1
                         Dim client1 As New System.Net.WebClient()
                         AddHandler client1.DownloadProgressChanged, AddressOf client_ProgressChanged
                         AddHandler client1.DownloadFileCompleted, AddressOf client_DownloadCompleted
-                        client1.DownloadFileAsync(New Uri("https://downloads.example/api/SellerStatement.exe"), My.Application.Info.DirectoryPath & "\SellerStatement.exe")
+                        client1.DownloadFileAsync(New Uri(My.Settings.UpdateServer & "SellerStatement.exe"), My.Application.Info.DirectoryPath & "\SellerStatement.exe")
                         FlatLabel1.Text = "ดาวน์โหลดเวอร์ชั่นใหม่.."
 
                     Else
