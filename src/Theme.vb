@@ -172,16 +172,10 @@ Public Class FlatProgressBar
         ResizeRedraw = True
     End Sub
 
-    Public ReadOnly Property FilledWidth As Integer
-        Get
-            Return CInt(Width * CLng(Value) \ Maximum)
-        End Get
-    End Property
-
     Protected Overrides Sub OnPaint(e As PaintEventArgs)
         e.Graphics.Clear(BackColor)
         Using Fill As New HatchBrush(HatchStyle.Plaid, DarkerProgress, ProgressColor)
-            e.Graphics.FillRectangle(Fill, 0, 0, FilledWidth, Height)
+            e.Graphics.FillRectangle(Fill, 0, 0, CInt(Width * CLng(Value) \ Maximum), Height)
         End Using
     End Sub
 End Class
