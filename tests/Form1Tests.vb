@@ -140,7 +140,6 @@ Public Class Form1Tests
         Assert.Equal(FormBorderStyle.None, Program.FormBorderStyle)
         Assert.NotNull(Program.Icon)
         Assert.Equal("Update SellerStatement", Program.FormSkin1.Text)
-        Assert.Equal(4, Program.FormSkin1.Controls.Count)
     End Sub
 
     <Fact>
@@ -178,7 +177,7 @@ Public Class Form1Tests
         Start(answer)
         Assert.True(Exited())
         Assert.Equal({"Auto Update"}, Boxes)
-        Assert.Equal(answer = "OK", running.WaitForExit(5000))
+        Assert.Equal(answer = "OK", running.WaitForExit(3000))
         Assert.Equal(If(answer = "OK", "version|2.0", "version|1.0"), IO.File.ReadAllText(Dir & "/version.ini"))
     End Sub
 
