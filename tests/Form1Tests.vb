@@ -23,12 +23,12 @@ Module UI
         Work.Add(job)
     End Sub
 
-    Public Function Run(Of T)(job As Func(Of T)) As T
-        Dim result As T, failure As Exception = Nothing
+    Public Sub Run(job As Action)
+        Dim failure As Exception = Nothing
         Dim done As New ManualResetEventSlim()
         Post(Sub()
                  Try
-                     result = job()
+                     job()
                  Catch ex As Exception
                      failure = ex
                  End Try
@@ -36,8 +36,7 @@ Module UI
              End Sub)
         done.Wait()
         If failure IsNot Nothing Then Throw failure
-        Return result
-    End Function
+    End Sub
 End Module
 
 'Each job through the program's own start (My.Application), against the stub server that .ci/run serves.
@@ -93,8 +92,8 @@ Public Class Form1Tests
         Next
     End Sub
 
-    Private Function Exited(Optional seconds As Integer = 20) As Boolean
-        Dim result = Done.Wait(seconds * 1000)
+    Private Function Exited() As Boolean
+        Dim result = Done.Wait(20000)
         If Failure IsNot Nothing Then Throw Failure
         Return result
     End Function

@@ -15,7 +15,7 @@ Public Class ThemeTests
 
     <Fact>
     Public Sub FormSkin_HeaderMovesTheFormAndMaximizesOnlyWhenAllowed()
-        UI.Run(Function()
+        UI.Run(Sub()
                    Using form As New Form With {.StartPosition = FormStartPosition.Manual, .Location = New Point(100, 100)}
                        Dim skin As New FormSkin With {.Dock = DockStyle.Fill}
                        form.Controls.Add(skin)
@@ -36,31 +36,28 @@ Public Class ThemeTests
                        Raise(skin, "OnMouseDoubleClick", 10, 10)
                        Assert.Equal(FormWindowState.Maximized, form.WindowState)
                    End Using
-                   Return True
-               End Function)
+               End Sub)
     End Sub
 
     <Fact>
     Public Sub FlatProgressBar_FillsTheShareOfValueInMaximum()
-        UI.Run(Function()
+        UI.Run(Sub()
                    Using bar As New FlatProgressBar With {.Size = New Size(100, 10), .BackColor = Color.Black, .Maximum = 200, .Value = 50}, picture = Render(bar)
                        Assert.NotEqual(Color.Black.ToArgb(), picture.GetPixel(20, 5).ToArgb())
                        Assert.Equal(Color.Black.ToArgb(), picture.GetPixel(30, 5).ToArgb())
                    End Using
-                   Return True
-               End Function)
+               End Sub)
     End Sub
 
     <Fact>
     Public Sub FlatStatusBar_ShowsTheTimeAndDateOnlyWhenAsked()
-        UI.Run(Function()
+        UI.Run(Sub()
                    Using bar As New FlatStatusBar With {.Size = New Size(300, 23), .BaseColor = Color.Black, .Text = ""}
                        Dim rightHalf = Function() Enumerable.Range(150, 150).Any(Function(x) Enumerable.Range(0, 23).Any(Function(y) Render(bar).GetPixel(x, y).ToArgb() <> Color.Black.ToArgb()))
                        Assert.False(rightHalf())
                        bar.ShowTimeDate = True
                        Assert.True(rightHalf())
                    End Using
-                   Return True
-               End Function)
+               End Sub)
     End Sub
 End Class
