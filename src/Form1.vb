@@ -28,7 +28,10 @@ Public Class Form1
                         For Each curProcess As Process In myProcess
                             Try
 
-                                curProcess.Kill()
+                                For Each runningProcess As Process In myProcess
+                                    runningProcess.Kill()
+                                    runningProcess.WaitForExit()
+                                Next
                                 Try
                                     Using client As New WebClient
                                         versionsite = client.DownloadString(My.Settings.UpdateServer & "version.ini")
@@ -71,7 +74,8 @@ Public Class Form1
                                 End Try
 
 
-                            Catch
+                            Catch ex As Exception
+                                FlatLabel1.Text = ex.Message
                             End Try
 
                             Exit For
@@ -133,6 +137,7 @@ Public Class Form1
 
 
         Catch ex As Exception
+            FlatLabel1.Text = ex.Message
         End Try
     End Sub
 
@@ -152,6 +157,11 @@ Public Class Form1
 
     Private Sub client_DownloadCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
         Try
+            If e.Error IsNot Nothing OrElse e.Cancelled Then
+                FlatLabel1.Text = "ไม่สามารถเช็คเวอร์ชั่นได้ กำลังลองใหม่อีกครั้ง.."
+                Timer1.Start()
+                Return
+            End If
             oWrite = New StreamWriter(My.Application.Info.DirectoryPath & "\version.ini")
             oWrite.Write("version|" & versionsite)
             oWrite.Close()
@@ -161,7 +171,7 @@ Public Class Form1
             Application.Exit()
 
         Catch ex As Exception
-
+            FlatLabel1.Text = ex.Message
         End Try
 
 

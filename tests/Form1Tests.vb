@@ -152,6 +152,16 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub Update_WhenTheDownloadFails_KeepsTheOldVersionAndRetries()
+        Dim folder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "NoExecutable")).FullName
+        IO.File.WriteAllText(folder & "/version.ini", "version|2.0")
+        Settings("UpdateServer") = New Uri(folder & "/").AbsoluteUri
+        Start()
+        Assert.True(Eventually(Function() Program.FlatLabel1.Text = Retry AndAlso Program.Timer1.Enabled))
+        Assert.Equal("version|1.0", IO.File.ReadAllText(Dir & "/version.ini"))
+    End Sub
+
+    <Fact>
     Public Sub UpToDate_FillsTheBarStartsSellerStatementAndExits()
         IO.File.WriteAllText(Dir & "/version.ini", "version|2.0")
         IO.File.Copy(StandIn, Dir & "/SellerStatement.exe")
