@@ -108,6 +108,13 @@ Public Class Form1Tests
         Return False
     End Function
 
+    'Points UpdateServer at a folder that holds only a version.ini with this text.
+    Private Shared Sub ServeFolder(name As String, versionIni As String)
+        Dim folder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), name)).FullName
+        IO.File.WriteAllText(folder & "/version.ini", versionIni)
+        Settings("UpdateServer") = New Uri(folder & "/").AbsoluteUri
+    End Sub
+
     Private Shared Function StandIns() As Process()
         Return Process.GetProcesses().Where(Function(p) CommandLine(p).Contains("SellerStatement.exe")).ToArray()
     End Function
@@ -153,9 +160,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub Update_WhenTheDownloadFails_KeepsTheOldVersionAndRetries()
-        Dim folder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "NoExecutable")).FullName
-        IO.File.WriteAllText(folder & "/version.ini", "version|2.0")
-        Settings("UpdateServer") = New Uri(folder & "/").AbsoluteUri
+        ServeFolder("NoExecutable", "version|2.0")
         Start()
         Assert.True(Eventually(Function() Program.FlatLabel1.Text = Retry AndAlso Program.Timer1.Enabled))
         Assert.Equal("version|1.0", IO.File.ReadAllText(Dir & "/version.ini"))
@@ -204,9 +209,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub Retry_AfterAnAnswerWithNoVersion_AsksToReinstallOnTheTickWhenVersionIniIsGone()
-        Dim folder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "NoVersion")).FullName
-        IO.File.WriteAllText(folder & "/version.ini", "<html>")
-        Settings("UpdateServer") = New Uri(folder & "/").AbsoluteUri
+        ServeFolder("NoVersion", "<html>")
         Start()
         Assert.True(Eventually(Function() Program.FlatLabel1.Text = Retry AndAlso Program.Timer1.Enabled))
         IO.File.Delete(Dir & "/version.ini")
