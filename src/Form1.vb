@@ -37,12 +37,9 @@ Public Class Form1
                                         versionsite = client.DownloadString(My.Settings.UpdateServer & "version.ini")
                                     End Using
 
-                                    Dim Sitever = versionsite
-                                    Dim CurVer = vercurren
+                                    Dim myStringArray() As String = versionsite.Split("|")
 
-                                    Dim myStringArray() As String = Sitever.Split("|")
-
-                                    Dim myStringArray2() As String = CurVer.Split("|")
+                                    Dim myStringArray2() As String = vercurren.Split("|")
 
 
                                     If myStringArray(0) = "version" Then
@@ -92,12 +89,9 @@ Public Class Form1
                             versionsite = client.DownloadString(My.Settings.UpdateServer & "version.ini")
                         End Using
 
-                        Dim Sitever = versionsite
-                        Dim CurVer = vercurren
+                        Dim myStringArray() As String = versionsite.Split("|")
 
-                        Dim myStringArray() As String = Sitever.Split("|")
-
-                        Dim myStringArray2() As String = CurVer.Split("|")
+                        Dim myStringArray2() As String = vercurren.Split("|")
 
 
                         If myStringArray(0) = "version" Then
@@ -200,12 +194,9 @@ Public Class Form1
                 End Using
 
 
-                Dim Sitever = versionsite
-                Dim CurVer = vercurren
+                Dim myStringArray() As String = versionsite.Split("|")
 
-                Dim myStringArray() As String = Sitever.Split("|")
-
-                Dim myStringArray2() As String = CurVer.Split("|")
+                Dim myStringArray2() As String = vercurren.Split("|")
 
 
                 If myStringArray(0) = "version" Then
