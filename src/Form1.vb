@@ -138,11 +138,11 @@ Public Class Form1
     Public Sub client_ProgressChanged(ByVal sender As Object, ByVal e As DownloadProgressChangedEventArgs)
 
         Try
-            Dim bytesReceived As Double = Double.Parse(e.BytesReceived.ToString)
-            Dim totalBytesToReceive As Double = Double.Parse(e.TotalBytesToReceive.ToString)
+            Dim bytesReceived As Double = e.BytesReceived
+            Dim totalBytesToReceive As Double = e.TotalBytesToReceive
             Dim percentage As Double = (bytesReceived / totalBytesToReceive) * 100
 
-            FlatProgressBar1.Value = Integer.Parse(Math.Truncate(percentage).ToString)
+            FlatProgressBar1.Value = Math.Truncate(percentage)
             FlatLabel1.Text = "กำลังดาน์โหลด.."
         Catch ex As Exception
         End Try
