@@ -4,7 +4,7 @@ Imports System.Net
 Public Class Form1
     Private WithEvents webclient1 As New Net.WebClient
     Dim oWrite As StreamWriter
-    Dim vercurren As String = ""
+    Dim versioncurrent As String = ""
     Dim versionsite As String = ""
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
@@ -13,17 +13,17 @@ Public Class Form1
             If (IO.File.Exists(My.Application.Info.DirectoryPath & "\version.ini")) Then
 
                 Using sr As New IO.StreamReader(My.Application.Info.DirectoryPath & "\version.ini")
-                    vercurren = sr.ReadToEnd
+                    versioncurrent = sr.ReadToEnd
 
                 End Using
 
 
                 If Process.GetProcessesByName("SellerStatement").Length > 0 Then
 
-                    Dim reE As Integer = MessageBox.Show("พบโปรแกรม SellerStatement กำลังเปิดอยู่ คุณต้องการปิดมันหรือไม่?", "Auto Update", MessageBoxButtons.OKCancel)
-                    If reE = DialogResult.Cancel Then
+                    Dim answer As DialogResult = MessageBox.Show("พบโปรแกรม SellerStatement กำลังเปิดอยู่ คุณต้องการปิดมันหรือไม่?", "Auto Update", MessageBoxButtons.OKCancel)
+                    If answer = DialogResult.Cancel Then
                         Application.Exit()
-                    ElseIf reE = DialogResult.OK Then
+                    ElseIf answer = DialogResult.OK Then
                         Dim myProcess() As Process = Process.GetProcessesByName("SellerStatement")
                         For Each curProcess As Process In myProcess
                             Try
@@ -37,14 +37,14 @@ Public Class Form1
                                         versionsite = client.DownloadString(My.Settings.UpdateServer & "version.ini")
                                     End Using
 
-                                    Dim myStringArray() As String = versionsite.Split("|")
+                                    Dim siteParts() As String = versionsite.Split("|")
 
-                                    Dim myStringArray2() As String = vercurren.Split("|")
+                                    Dim currentParts() As String = versioncurrent.Split("|")
 
 
-                                    If myStringArray(0) = "version" Then
-                                        If myStringArray(1) <> myStringArray2(1) Then
-                                            versionsite = myStringArray(1)
+                                    If siteParts(0) = "version" Then
+                                        If siteParts(1) <> currentParts(1) Then
+                                            versionsite = siteParts(1)
 
                                             Dim client1 As New System.Net.WebClient()
                                             AddHandler client1.DownloadProgressChanged, AddressOf client_ProgressChanged
@@ -89,14 +89,14 @@ Public Class Form1
                             versionsite = client.DownloadString(My.Settings.UpdateServer & "version.ini")
                         End Using
 
-                        Dim myStringArray() As String = versionsite.Split("|")
+                        Dim siteParts() As String = versionsite.Split("|")
 
-                        Dim myStringArray2() As String = vercurren.Split("|")
+                        Dim currentParts() As String = versioncurrent.Split("|")
 
 
-                        If myStringArray(0) = "version" Then
-                            If myStringArray(1) <> myStringArray2(1) Then
-                                versionsite = myStringArray(1)
+                        If siteParts(0) = "version" Then
+                            If siteParts(1) <> currentParts(1) Then
+                                versionsite = siteParts(1)
 
                                 Dim client1 As New System.Net.WebClient()
                                 AddHandler client1.DownloadProgressChanged, AddressOf client_ProgressChanged
@@ -189,19 +189,19 @@ Public Class Form1
                 End Using
 
                 Using sr As New IO.StreamReader(My.Application.Info.DirectoryPath & "\version.ini")
-                    vercurren = sr.ReadToEnd
+                    versioncurrent = sr.ReadToEnd
 
                 End Using
 
 
-                Dim myStringArray() As String = versionsite.Split("|")
+                Dim siteParts() As String = versionsite.Split("|")
 
-                Dim myStringArray2() As String = vercurren.Split("|")
+                Dim currentParts() As String = versioncurrent.Split("|")
 
 
-                If myStringArray(0) = "version" Then
-                    If myStringArray(1) <> myStringArray2(1) Then
-                        versionsite = myStringArray(1)
+                If siteParts(0) = "version" Then
+                    If siteParts(1) <> currentParts(1) Then
+                        versionsite = siteParts(1)
 
                         Dim client1 As New System.Net.WebClient()
                         AddHandler client1.DownloadProgressChanged, AddressOf client_ProgressChanged
