@@ -39,7 +39,7 @@ Module UI
     End Sub
 End Module
 
-'Each job through the program's own start (My.Application), against the stub server that .ci/run serves.
+'Each use of the updater through the program's own start (My.Application), against the stub server that .ci/run serves.
 Public Class Form1Tests
     Implements IDisposable
 

@@ -1,6 +1,6 @@
 Imports AutoUpdateSellerStatement
 
-'The theme's rules that the jobs rest on, on the one UI thread.
+'The theme's rules that the updater's window rests on, on the one UI thread.
 Public Class ThemeTests
 
     Private Shared Sub Raise(control As Control, handler As String, x As Integer, y As Integer)
