@@ -54,7 +54,7 @@ Public Class Form1
 
                                         Else
                                             FlatLabel1.Text = "เวอร์ชั่นล่าสุดแล้ว"
-                                            FlatProgressBar1.Value = FlatProgressBar1.Maximum
+                                            FlatProgressBar1.Value = 100
                                             Process.Start(My.Application.Info.DirectoryPath & "\SellerStatement.exe")
                                             Application.Exit()
                                         End If
@@ -106,7 +106,7 @@ Public Class Form1
 
                             Else
                                 FlatLabel1.Text = "เวอร์ชั่นล่าสุดแล้ว"
-                                FlatProgressBar1.Value = FlatProgressBar1.Maximum
+                                FlatProgressBar1.Value = 100
                                 Process.Start(My.Application.Info.DirectoryPath & "\SellerStatement.exe")
                                 Application.Exit()
                             End If
@@ -211,7 +211,7 @@ Public Class Form1
 
                     Else
                         FlatLabel1.Text = "เวอร์ชั่นล่าสุดแล้ว"
-                        FlatProgressBar1.Value = FlatProgressBar1.Maximum
+                        FlatProgressBar1.Value = 100
                         Process.Start(My.Application.Info.DirectoryPath & "\SellerStatement.exe")
                         Application.Exit()
                     End If
