@@ -53,7 +53,11 @@ Public Class ThemeTests
     Public Sub FlatStatusBar_ShowsTheTimeAndDateOnlyWhenAsked()
         UI.Run(Sub()
                    Using bar As New FlatStatusBar With {.Size = New Size(300, 23), .BaseColor = Color.Black, .Text = ""}
-                       Dim rightHalf = Function() Enumerable.Range(150, 150).Any(Function(x) Enumerable.Range(0, 23).Any(Function(y) Render(bar).GetPixel(x, y).ToArgb() <> Color.Black.ToArgb()))
+                       Dim rightHalf = Function()
+                                           Using picture = Render(bar)
+                                               Return Enumerable.Range(150, 150).Any(Function(x) Enumerable.Range(0, 23).Any(Function(y) picture.GetPixel(x, y).ToArgb() <> Color.Black.ToArgb()))
+                                           End Using
+                                       End Function
                        Assert.False(rightHalf())
                        bar.ShowTimeDate = True
                        Assert.True(rightHalf())
